@@ -72,7 +72,7 @@ namespace QRCode
                         {
                             // The bitmap is opened by full path under the current directory, while
                             // the JPEG is saved by relative name into the same directory.
-                            Bitmap imagen = new Bitmap(DirActual() + "\\" + sBMP);
+                            Bitmap imagen = new Bitmap(DirActual() + "/" + sBMP);
                             imagen.Save(sJPG, ImageFormat.Jpeg);
                         }
                         catch (Exception)
