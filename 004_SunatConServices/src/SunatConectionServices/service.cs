@@ -101,6 +101,66 @@ namespace SunatConServices.SunatConectionServices
         public string partyType;
     }
 
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("svcutil", "4.7.3601.0")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://service.sunat.gob.pe")]
+    [System.Xml.Serialization.XmlRootAttribute("sendPackResponse", Namespace="http://service.sunat.gob.pe", IsNullable=false)]
+    public partial class sendPackResponse
+    {
+    }
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("svcutil", "4.7.3601.0")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://service.sunat.gob.pe")]
+    [System.Xml.Serialization.XmlRootAttribute("sendPack", Namespace="http://service.sunat.gob.pe", IsNullable=false)]
+    public partial class sendPackRequest
+    {
+    }
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("svcutil", "4.7.3601.0")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://service.sunat.gob.pe")]
+    [System.Xml.Serialization.XmlRootAttribute("sendSummaryResponse", Namespace="http://service.sunat.gob.pe", IsNullable=false)]
+    public partial class sendSummaryResponse
+    {
+        
+        /// <remarks/>
+        [System.Xml.Serialization.XmlElementAttribute(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string ticket;
+    }
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("svcutil", "4.7.3601.0")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://service.sunat.gob.pe")]
+    [System.Xml.Serialization.XmlRootAttribute("sendSummary", Namespace="http://service.sunat.gob.pe", IsNullable=false)]
+    public partial class sendSummaryRequest
+    {
+        
+        /// <remarks/>
+        [System.Xml.Serialization.XmlElementAttribute(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string fileName;
+        
+        /// <remarks/>
+        [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")]
+        public byte[] contentFile;
+        
+        /// <remarks/>
+        [System.Xml.Serialization.XmlElementAttribute(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string partyType;
+    }
+
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
     [System.ServiceModel.ServiceContractAttribute(Namespace="http://service.sunat.gob.pe", ConfigurationName="SunatConectionServices.billService")]
     public interface billService
@@ -125,5 +185,68 @@ namespace SunatConServices.SunatConectionServices
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults=true)]
         [return: System.ServiceModel.MessageParameterAttribute(Name="ticket")]
         SunatConServices.SunatConectionServices.sendSummaryResponse sendSummary(SunatConServices.SunatConectionServices.sendSummaryRequest request);
+    }
+
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
+    public partial class billServiceClient : System.ServiceModel.ClientBase<SunatConServices.SunatConectionServices.billService>, SunatConServices.SunatConectionServices.billService
+    {
+        
+        public billServiceClient(System.ServiceModel.Channels.Binding binding, System.ServiceModel.EndpointAddress remoteAddress) : 
+                base(binding, remoteAddress)
+        {
+        }
+        
+        [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+        SunatConServices.SunatConectionServices.getStatusResponse SunatConServices.SunatConectionServices.billService.getStatus(SunatConServices.SunatConectionServices.getStatusRequest request)
+        {
+            return base.Channel.getStatus(request);
+        }
+        
+        public SunatConServices.SunatConectionServices.statusResponse getStatus(string ticket)
+        {
+            SunatConServices.SunatConectionServices.getStatusRequest inValue = new SunatConServices.SunatConectionServices.getStatusRequest();
+            inValue.ticket = ticket;
+            SunatConServices.SunatConectionServices.getStatusResponse retVal = ((SunatConServices.SunatConectionServices.billService)(this)).getStatus(inValue);
+            return retVal.status;
+        }
+        
+        [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+        SunatConServices.SunatConectionServices.sendBillResponse SunatConServices.SunatConectionServices.billService.sendBill(SunatConServices.SunatConectionServices.sendBillRequest request)
+        {
+            return base.Channel.sendBill(request);
+        }
+        
+        public byte[] sendBill(string fileName, byte[] contentFile, string partyType)
+        {
+            SunatConServices.SunatConectionServices.sendBillRequest inValue = new SunatConServices.SunatConectionServices.sendBillRequest();
+            inValue.fileName = fileName;
+            inValue.contentFile = contentFile;
+            inValue.partyType = partyType;
+            SunatConServices.SunatConectionServices.sendBillResponse retVal = ((SunatConServices.SunatConectionServices.billService)(this)).sendBill(inValue);
+            return retVal.applicationResponse;
+        }
+        
+        [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+        SunatConServices.SunatConectionServices.sendPackResponse SunatConServices.SunatConectionServices.billService.sendPack(SunatConServices.SunatConectionServices.sendPackRequest request)
+        {
+            return base.Channel.sendPack(request);
+        }
+        
+        [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+        SunatConServices.SunatConectionServices.sendSummaryResponse SunatConServices.SunatConectionServices.billService.sendSummary(SunatConServices.SunatConectionServices.sendSummaryRequest request)
+        {
+            return base.Channel.sendSummary(request);
+        }
+        
+        public string sendSummary(string fileName, byte[] contentFile, string partyType)
+        {
+            SunatConServices.SunatConectionServices.sendSummaryRequest inValue = new SunatConServices.SunatConectionServices.sendSummaryRequest();
+            inValue.fileName = fileName;
+            inValue.contentFile = contentFile;
+            inValue.partyType = partyType;
+            SunatConServices.SunatConectionServices.sendSummaryResponse retVal = ((SunatConServices.SunatConectionServices.billService)(this)).sendSummary(inValue);
+            return retVal.ticket;
+        }
     }
 }

@@ -115,4 +115,33 @@ namespace SunatConServices.SunatConsultaProd
         [return: System.ServiceModel.MessageParameterAttribute(Name="status")]
         SunatConServices.SunatConsultaProd.getStatusResponse getStatus(SunatConServices.SunatConsultaProd.getStatusRequest request);
     }
+
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
+    public partial class billServiceClient : System.ServiceModel.ClientBase<SunatConServices.SunatConsultaProd.billService>, SunatConServices.SunatConsultaProd.billService {
+        
+        public billServiceClient(System.ServiceModel.Channels.Binding binding, System.ServiceModel.EndpointAddress remoteAddress) : 
+                base(binding, remoteAddress) {
+        }
+        
+        [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+        SunatConServices.SunatConsultaProd.getStatusCdrResponse SunatConServices.SunatConsultaProd.billService.getStatusCdr(SunatConServices.SunatConsultaProd.getStatusCdrRequest request) {
+            return base.Channel.getStatusCdr(request);
+        }
+        
+        public SunatConServices.SunatConsultaProd.statusResponse getStatusCdr(string rucComprobante, string tipoComprobante, string serieComprobante, int numeroComprobante) {
+            SunatConServices.SunatConsultaProd.getStatusCdrRequest inValue = new SunatConServices.SunatConsultaProd.getStatusCdrRequest();
+            inValue.rucComprobante = rucComprobante;
+            inValue.tipoComprobante = tipoComprobante;
+            inValue.serieComprobante = serieComprobante;
+            inValue.numeroComprobante = numeroComprobante;
+            SunatConServices.SunatConsultaProd.getStatusCdrResponse retVal = ((SunatConServices.SunatConsultaProd.billService)(this)).getStatusCdr(inValue);
+            return retVal.statusCdr;
+        }
+        
+        [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+        SunatConServices.SunatConsultaProd.getStatusResponse SunatConServices.SunatConsultaProd.billService.getStatus(SunatConServices.SunatConsultaProd.getStatusRequest request) {
+            return base.Channel.getStatus(request);
+        }
+    }
 }

@@ -166,8 +166,8 @@ namespace SunatConServices.classes
             // The zip sits beside the XML with the same base name. For example,
             // "D:\docs\F001-1.xml" gives "D:\docs\F001-1.zip", and outputResponse "D:\out" gives
             // "D:\out\F001-1.xml.out".
-            string NombreZip = Path.GetDirectoryName(PathFileXML) + "\\" + Path.GetFileNameWithoutExtension(PathFileXML) + ".zip";
-            string SalidaResponse = outputResponse + "\\" + Path.GetFileNameWithoutExtension(PathFileXML) + ".xml.out";
+            string NombreZip = Path.GetDirectoryName(PathFileXML) + "/" + Path.GetFileNameWithoutExtension(PathFileXML) + ".zip";
+            string SalidaResponse = outputResponse + "/" + Path.GetFileNameWithoutExtension(PathFileXML) + ".xml.out";
             string ConstanciaRecepcion = "";
             string pRecibe = "";
             string cResult;
