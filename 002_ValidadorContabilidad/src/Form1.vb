@@ -260,7 +260,7 @@ Public Class Form1
     Private Sub GetNoCer(ByVal cer As String)
         Dim arrBytesCert() As Byte
         Dim cont As Int32 = 1
-        arrBytesCert = System.Text.Encoding.UTF8.GetBytes(cer)
+        arrBytesCert = Convert.FromBase64String(cer)
         Dim oCertificado As New X509Certificate2(arrBytesCert)
         ' SerialNumber is hex text, and only the characters in even positions are kept. For
         ' example, "A1B2C3" gives "123".
