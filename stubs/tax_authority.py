@@ -17,6 +17,7 @@ calls. The certificate names a CRL that it serves over plain HTTP, so revocation
 import argparse, base64, hashlib, http.server, io, json, os, re, shutil, socketserver, ssl
 import subprocess, sys, tempfile, threading, time, urllib.parse, uuid, zipfile
 import xml.etree.ElementTree as ET
+from xml.sax.saxutils import escape
 
 HOSTS = ["e-beta.sunat.gob.pe", "e-factura.sunat.gob.pe", "e-guiaremision.sunat.gob.pe",
          "www.sunat.gob.pe", "ose.pe", "ose-test.com", "gre-test.nubefact.com",
@@ -103,9 +104,9 @@ def find_local(root, name):
 
 
 def read_document(file_name, zipped, types):
-    """Checks a zip as the tax authority takes it and returns (ruc, type, series, number, ID).
-    A broken package raises Refused (a fault); a document whose content breaks a rule returns
-    with a sixth item, the Refused that its CDR reports."""
+    """Checks a zip as the tax authority takes it; returns (ruc, type, series, number, ID, fault).
+    A broken package raises Refused (a fault); fault is the Refused that the CDR of a document
+    whose content breaks a rule reports, else None."""
     m = re.fullmatch(r"(\d{11})-(\w{2})-(\w{1,8})-(\d{1,8})\.zip", file_name or "")
     if not m:
         raise Refused("0151", "El nombre del archivo ZIP es incorrecto: %s" % file_name)
@@ -137,10 +138,10 @@ def read_document(file_name, zipped, types):
         code = root.findtext("cbc:DespatchAdviceTypeCode", "", NS).strip()
     elif kind == "VoidedDocuments" and tipo in ("RA", "RR"):
         code = tipo
-    fault = None
+    fault, expected = None, file_name[12:-4] if tipo in ("RC", "RA", "RR") else "%s-%s" % (serie, numero)
     if code != tipo:
         fault = Refused("1003", "El XML (%s %s) no es un documento de tipo %s" % (kind, code, tipo))
-    elif doc_id != file_name[12:-4] if tipo in ("RC", "RA", "RR") else doc_id != "%s-%s" % (serie, numero):
+    elif doc_id != expected:
         fault = Refused("1001", "El ID %s no coincide con el nombre del archivo %s" % (doc_id, file_name))
     elif not any(ruc == (e.text or "").strip() for p in root if local(p.tag).endswith(("SupplierParty", "AgentParty"))
                  for e in p.iter()):
@@ -173,10 +174,6 @@ def make_cdr(name, cdr_id, ruc, doc_id, tipo, fault):
     with zipfile.ZipFile(out, "w", zipfile.ZIP_DEFLATED) as z:
         z.writestr("R-%s.xml" % name, xml)
     return out.getvalue()
-
-
-def escape(text):
-    return text.replace("&", "&amp;").replace("<", "&lt;").replace(">", "&gt;")
 
 
 class State:
@@ -271,7 +268,7 @@ class Handler(http.server.BaseHTTPRequestHandler):
             env = ET.fromstring(body)
             op = next(iter(env.find("soap:Body", NS)))
         except (ET.ParseError, TypeError, StopIteration):
-            return self.fault(Refused("0300", "Mensaje SOAP no valido"), "Client")
+            return self.fault(Refused("0300", "Mensaje SOAP no valido"))
         args = {local(e.tag): (e.text or "").strip() for e in op.iter()}
         user, password = find_local(env, "Username"), find_local(env, "Password")
         user = (user.text or "") if user is not None else ""
