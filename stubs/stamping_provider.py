@@ -286,7 +286,7 @@ class Handler(http.server.BaseHTTPRequestHandler):
         self.wfile.write(data)
 
     def log_message(self, fmt, *args):
-        sys.stderr.write("%s %s\n" % (self.requestline, fmt % args if args else ""))
+        sys.stderr.write("%s %s\n" % (self.log_date_time_string(), fmt % args))
 
 
 def main():
