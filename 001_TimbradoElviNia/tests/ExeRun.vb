@@ -4,14 +4,6 @@
 ''' </summary>
 Public Module ExeRun
 
-    ''' <summary>
-    ''' Opens this process's own connection to the X display and keeps it while the tests run: Xvfb
-    ''' resets when its last client leaves, and a program started during the reset finds no display.
-    ''' </summary>
-    Sub New()
-        Dim underlined = System.Windows.Forms.SystemInformation.MenuAccessKeysUnderlined
-    End Sub
-
     Public Function RepoRoot() As String
         Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do Until File.Exists(Path.Combine(d.FullName, "Backend.sln"))
@@ -26,8 +18,9 @@ Public Module ExeRun
         Dim src = Path.Combine(RepoRoot(), "001_TimbradoElviNia", "src", "bin", cfg, "net48")
         Dim dir = Path.Combine(Path.GetTempPath(), "timbrado-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
+        ' Not File.Copy: Mono's sendfile loop in it was seen to spin forever on a short copy.
         For Each f In Directory.GetFiles(src)
-            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+            File.WriteAllBytes(Path.Combine(dir, Path.GetFileName(f)), File.ReadAllBytes(f))
         Next
         Return dir
     End Function
