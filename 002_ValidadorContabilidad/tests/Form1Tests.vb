@@ -36,11 +36,16 @@ Public Class Form1Tests
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vc" & Guid.NewGuid().ToString("N"))
     Private ReadOnly cert As String
 
+    Private Shared ReadOnly LogTxt As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Log.txt")
+
     Shared Sub New()
         ' The test host starts from the SDK's folder, the program from its own: point Form1's
-        ' Archivos folder where it is when the program starts, beside ValidadorContabilidad.exe.
+        ' folder, and its Archivos folder, where they are when the program starts, beside
+        ' ValidadorContabilidad.exe.
         Dim t As Type = GetType(ValidadorContabilidad.Form1)
-        t.GetField("cStartPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, AppDomain.CurrentDomain.BaseDirectory & "\Archivos\")
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+        t.GetField("cStartPath", flags).SetValue(Nothing, AppDomain.CurrentDomain.BaseDirectory & "\Archivos\")
+        t.GetField("cStartPathO", flags).SetValue(Nothing, AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c))
     End Sub
 
     Public Sub New()
@@ -81,8 +86,9 @@ Public Class Form1Tests
         Return P(name)
     End Function
 
-    ' Presses Validar on a new Form1 with the files in the kinds' slots and returns the Información box.
-    Private Function Validar(files As String(), Optional key As String = "llave.key", Optional clave As String = "clave1") As String
+    ' Presses Validar on a new Form1 with the files in the kinds' slots, then Guardar if asked, and
+    ' returns the Información box.
+    Private Function Validar(files As String(), Optional key As String = "llave.key", Optional clave As String = "clave1", Optional guardar As Boolean = False) As String
         ' A missing schema would stop the run at a message box.
         Assert.True(File.Exists(AppDomain.CurrentDomain.BaseDirectory & "/Archivos/AuxiliarCtas.xsd"))
         Using f As New ValidadorContabilidad.Form1()
@@ -97,6 +103,7 @@ Public Class Form1Tests
             f.PrivateKeyBox.Text = If(key Is Nothing, "", P(key))
             f.Clave.Text = clave
             f.ValidarBtn.PerformClick()
+            If guardar Then f.GuardarBtn.PerformClick()
             Return f.txtInfo.Text
         End Using
     End Function
@@ -126,10 +133,13 @@ Public Class Form1Tests
     Public Sub BrokenRuleIsReported(kind As Integer, good As String, bad As String, message As String)
         Dim files(4) As String
         files(kind) = Xml(kind, "mal.xml", Function(x) x.Replace(good, bad))
-        Dim info = Validar(files)
+        File.Delete(LogTxt)
+        Dim info = Validar(files, guardar:=True)
         Assert.Contains("* La estructura es correcta", info)
         Assert.Contains(message, info)
         Assert.DoesNotContain("* La información del archivo es correcta", info)
+        ' Guardar keeps what the Información box shows in Log.txt beside the program.
+        Assert.Contains(message, File.ReadAllText(LogTxt, Text.Encoding.Default))
     End Sub
 
     <Fact>
@@ -147,6 +157,14 @@ Public Class Form1Tests
         Dim info = Validar({Nothing, Xml(1, "ok.xml"), Nothing, Nothing, Nothing}, clave:="otra")
         Assert.Contains("*No se ha podido crear el sello", info)
         Assert.DoesNotContain("* El sello es correcto", info)
+    End Sub
+
+    <Fact>
+    Public Sub SealWithAPrivatePemIsMadeByArchivosOpenssl()
+        Dim ok = Validar({Nothing, Xml(1, "ok.xml"), Nothing, Nothing, Nothing}, key:="priv.pem", clave:="")
+        Assert.Contains("* El sello es correcto", ok)
+        Dim tampered = Xml(1, "sello.xml", Function(x) x.Replace("SaldoFin=""130""", "SaldoFin=""131"""))
+        Assert.Contains("* El sello no es correcto", Validar({Nothing, tampered, Nothing, Nothing, Nothing}, key:="priv.pem", clave:=""))
     End Sub
 
     <Fact>
