@@ -71,10 +71,10 @@ Public Class Inicio
             End If
 
             cmdInicio.Timbrado(Environment.GetCommandLineArgs()(1), Environment.GetCommandLineArgs()(2),
-                               Environment.GetCommandLineArgs()(3), Environment.GetCommandLineArgs()(4),
+                               Environment.GetCommandLineArgs()(3), Environment.GetCommandLineArgs()(4).ToUpper,
                                Environment.GetCommandLineArgs()(5), Environment.GetCommandLineArgs()(6),
                                Environment.GetCommandLineArgs()(7),
-                               Environment.GetCommandLineArgs()(9), cProxy, nLog)
+                               Environment.GetCommandLineArgs()(9).ToUpper, cProxy, nLog)
         Else
             Console.WriteLine("No se han indicado los parámetros necesarios:")
             Console.WriteLine("1-usuario, 2-contraseña, 3-xml, 4-ambiente: Teste/Producción, 5-llave pública, 6-llave privada, 7-clave llave privada")
@@ -191,7 +191,7 @@ Public Class Inicio
             If Opcion = "S" Then
                 nOpcion = Archivo.ToUpper().IndexOf(".XML")
                 nombre_archivo = Archivo.Substring(0, nOpcion + 4)
-                aUUID = Archivo.Substring(nOpcion + 5).Split(" ")
+                aUUID = Mid(Archivo, nOpcion + 6).Split(" ")
                 cClvMotivo = aUUID(0)
 
                 If aUUID.Length > 1 Then
