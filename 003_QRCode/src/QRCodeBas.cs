@@ -66,17 +66,19 @@ namespace QRCode
                     if (nOpc == 1)
                     {
                         FastQRCode(ref sCodigo, ref sBMP);
-                        // Any failure to load or convert the bitmap is ignored, and the method
-                        // still returns true.
+                        // A failure to load or convert the bitmap makes the method return false.
                         try
                         {
                             // The bitmap is opened by full path under the current directory, while
                             // the JPEG is saved by relative name into the same directory.
-                            Bitmap imagen = new Bitmap(DirActual() + "/" + sBMP);
-                            imagen.Save(sJPG, ImageFormat.Jpeg);
+                            using (Bitmap imagen = new Bitmap(DirActual() + "/" + sBMP))
+                            {
+                                imagen.Save(sJPG, ImageFormat.Jpeg);
+                            }
                         }
                         catch (Exception)
                         {
+                            resultado = false;
                         }
                     }
                     else
