@@ -269,7 +269,7 @@ class Handler(http.server.BaseHTTPRequestHandler):
             op = next(iter(env.find("soap:Body", NS)))
         except (ET.ParseError, TypeError, StopIteration):
             return self.fault(Refused("0300", "Mensaje SOAP no valido"))
-        args = {local(e.tag): (e.text or "").strip() for e in op.iter()}
+        args = {e.tag: (e.text or "").strip() for e in op.iter()}  # unqualified parts, as the service reads them
         user, password = find_local(env, "Username"), find_local(env, "Password")
         user = (user.text or "") if user is not None else ""
         if user not in self.server.state.users or self.server.state.users[user] != (password.text if password is not None else None):

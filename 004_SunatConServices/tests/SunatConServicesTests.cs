@@ -102,5 +102,21 @@ namespace SunatConServices.Tests
             Assert.Contains("Connection refused", answer);
             Assert.Contains("<CodProtheus>0004</CodProtheus>", answer);
         }
+
+        [Fact]
+        public void Program_WritesTheErrorWhenTheChannelFaultsOnOpen()
+        {
+            string dir = TestKit.NewDir();
+            string output = Directory.CreateDirectory(Path.Combine(dir, "out")).FullName;
+            string xml = TestKit.MakeUbl(dir, "20100000001-01-F001-1.xml", "Invoice", "F001-1");
+            var env = new Dictionary<string, string> { ["HTTPS_PROXY"] = "http://127.0.0.1:" + TestKit.FreePort() };
+
+            // No user name: the client's Open fails and leaves it faulted.
+            var run = TestKit.Run(env, "S1", "D", "", "moddatos", "SUNAT", "false", xml, output, TestKit.MakePfx(dir), "123456", "E", "", "false");
+            Assert.Equal(0, run.ExitCode);
+            string answer = File.ReadAllText(Path.Combine(output, "20100000001-01-F001-1.xml.out"));
+            Assert.Contains("<HasError>True</HasError>", answer);
+            Assert.EndsWith("</Response>", answer.Trim());
+        }
     }
 }

@@ -93,7 +93,7 @@ namespace SunatConServices.SunatConectionServices
         public string fileName;
         
         /// <remarks/>
-        [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")]
+        [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary", Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public byte[] contentFile;
         
         /// <remarks/>
@@ -153,7 +153,7 @@ namespace SunatConServices.SunatConectionServices
         public string fileName;
         
         /// <remarks/>
-        [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")]
+        [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary", Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public byte[] contentFile;
         
         /// <remarks/>

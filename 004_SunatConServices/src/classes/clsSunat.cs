@@ -361,7 +361,7 @@ namespace SunatConServices.classes
                             {
                                 Console.ReadKey();
                             }
-                            service.Close();
+                            if (service.State == CommunicationState.Faulted) { service.Abort(); } else { service.Close(); }
                             lProcessSend = true;
                         }
                         
@@ -496,7 +496,7 @@ namespace SunatConServices.classes
                         {
                             Console.ReadKey();
                         }
-                        service.Close();
+                        if (service.State == CommunicationState.Faulted) { service.Abort(); } else { service.Close(); }
                         lProcessSend = true;
                     }
                 }
@@ -657,7 +657,7 @@ namespace SunatConServices.classes
             catch (Exception e)
             {
                 Console.WriteLine("CLOSE SERVICE  :/");
-                service.Close();
+                if (service.State == CommunicationState.Faulted) { service.Abort(); } else { service.Close(); }
 
                 Console.WriteLine("EXCEPTION :");
                 string cMessage = e.Message;
