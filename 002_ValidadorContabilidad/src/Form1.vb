@@ -57,34 +57,29 @@ Public Class Form1
     Private Sub TextBox1_TextChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileCt.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
         ' FileDialog is shared by the five XML boxes. On cancel, FileName still holds the last
-        ' path chosen through it, and that path lands in this box.
-        FileDialog.ShowDialog()
-        FileCt.Text = FileDialog.FileName
+        ' path chosen through it, so the box takes FileName only when the dialog returns OK.
+        If FileDialog.ShowDialog() = DialogResult.OK Then FileCt.Text = FileDialog.FileName
     End Sub
 
     Private Sub FileBn_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileBn.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
-        FileDialog.ShowDialog()
-        FileBn.Text = FileDialog.FileName
+        If FileDialog.ShowDialog() = DialogResult.OK Then FileBn.Text = FileDialog.FileName
     End Sub
 
     Private Sub FilePl_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilePl.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
-        FileDialog.ShowDialog()
-        FilePl.Text = FileDialog.FileName
+        If FileDialog.ShowDialog() = DialogResult.OK Then FilePl.Text = FileDialog.FileName
     End Sub
 
 
     Private Sub FileAF_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileAF.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
-        FileDialog.ShowDialog()
-        FileAF.Text = FileDialog.FileName
+        If FileDialog.ShowDialog() = DialogResult.OK Then FileAF.Text = FileDialog.FileName
     End Sub
 
     Private Sub FileAC_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileAC.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
-        FileDialog.ShowDialog()
-        FileAC.Text = FileDialog.FileName
+        If FileDialog.ShowDialog() = DialogResult.OK Then FileAC.Text = FileDialog.FileName
     End Sub
 
     Private Sub ChkCt_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkCt.CheckedChanged
@@ -167,6 +162,7 @@ Public Class Form1
                         End If
                     Catch ex As Exception
                         cInfo &= ex.ToString()
+                        lSave = True
                     End Try
                     cInfo &= "--------------------------------------------------------------------" & vbCrLf
                 End If
@@ -214,9 +210,9 @@ Public Class Form1
                 If op = 1 Then
                     If InStr(datos, "BEGIN CERTIFICATE") > 0 Then
                         lvldArchivo = True
-                        ' Only LF breaks are removed. chkEncabezado compares the Certificado
+                        ' CR and LF breaks are removed. chkEncabezado compares the Certificado
                         ' attribute with this exact single-line base64 string.
-                        cCertificado = datos.Replace("-----BEGIN CERTIFICATE-----" & vbLf, "")
+                        cCertificado = datos.Replace(vbCr, "").Replace("-----BEGIN CERTIFICATE-----" & vbLf, "")
                         cCertificado = cCertificado.Replace(vbLf & "-----END CERTIFICATE-----", "")
                         cCertificado = cCertificado.Replace(vbLf, "")
                         ' GetNoCer appends to noCert, so it has to be cleared first.
@@ -478,12 +474,12 @@ Public Class Form1
                     ' AF and FC require NumOrden, DE and CO require NumTramite, and any other
                     ' value needs neither.
                     Case "AF", "FC"
-                        If nodo(0).SelectSingleNode("@" & "NumOrden").InnerText = "" Then
+                        If nodo(0).SelectSingleNode("@" & "NumOrden")?.InnerText = "" Then
                             cInfo &= "* El número de orden no debe estar vacío para el tipo de silicitud" & tipSol & vbCrLf
                             nError += 1
                         End If
                     Case "DE", "CO"
-                        If nodo(0).SelectSingleNode("@" & "NumTramite").InnerText = "" Then
+                        If nodo(0).SelectSingleNode("@" & "NumTramite")?.InnerText = "" Then
                             cInfo &= "* El número de trámite no debe estar vacío para el tipo de silicitud" & tipSol & vbCrLf
                             nError += 1
                         End If
@@ -541,7 +537,7 @@ Public Class Form1
             ' one less. For example, level 3 under 101 needs account 101 at level 2.
             nNivel = Convert.ToInt16(nodoCuenta.SelectSingleNode("@" & "Nivel").InnerText)
             If nNivel > 1 Then
-                If nodoCuenta.SelectSingleNode("@" & "SubCtaDe").InnerText = "" Then
+                If nodoCuenta.SelectSingleNode("@" & "SubCtaDe")?.InnerText = "" Then
                     cInfo &= "* Sebe informar la subcuenta de la cuenta " & nodoCuenta.SelectSingleNode("@" & "NumCta").InnerText & vbCrLf
                     nError += 1
                 Else
@@ -606,8 +602,9 @@ Public Class Form1
                     nError += 1
                 End If
             Next
-            ' Each Poliza must balance by exact Double equality of its summed Debe and Haber.
-            If totalDebe <> totalHaber Then
+            ' Each Poliza must balance: its summed Debe and Haber are compared rounded to cents,
+            ' because Double sums of cent amounts are not exact.
+            If Math.Round(totalDebe, 2) <> Math.Round(totalHaber, 2) Then
                 cInfo &= "* La información de la póliza " & nodoTotales1.SelectSingleNode("@" & "NumUnIdenPol").InnerText & " es incorrecta." & vbCrLf
                 nError += 1
             End If
@@ -628,7 +625,8 @@ Public Class Form1
 
     ''' <summary>
     ''' Returns False when a voucher or payment element has a Moneda other than MXN but no TipCamb
-    ''' in its markup. Only the first element of each kind is examined.
+    ''' in its markup. A missing Moneda counts as MXN. Only the first element of each kind is
+    ''' examined.
     ''' </summary>
     Private Function TipCambio(ByVal nodo As System.Xml.XmlElement, ByVal lPoliza As Boolean) As Boolean
         Dim tCambio As Boolean = True
@@ -657,7 +655,7 @@ Public Class Form1
             End If
             nodoTipoMoneda = nodo.GetElementsByTagName(cElemento)
             If nodoTipoMoneda.Count > 0 Then
-                If nodoTipoMoneda(0).SelectSingleNode("@" & "Moneda").InnerText <> "MXN" Then
+                If If(nodoTipoMoneda(0).SelectSingleNode("@" & "Moneda")?.InnerText, "MXN") <> "MXN" Then
                     If InStr(nodoTipoMoneda(0).OuterXml, "TipCamb") = 0 Then
                         tCambio = False
                         Exit For
@@ -1020,6 +1018,7 @@ Public Class Form1
                     vHasta = True
                 End If
             End While
+            a.Close()
         End If
     End Sub
 

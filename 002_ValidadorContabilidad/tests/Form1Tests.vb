@@ -119,17 +119,27 @@ Public Class Form1Tests
         Assert.Equal(5, Count(info, "* La información del archivo es correcta"))
         Assert.Equal(5, Count(info, "* El sello es correcto"))
         Assert.DoesNotContain("corresponde", info)
+        ' A certificate saved with Windows line endings, and a Poliza whose cents do not add up
+        ' exactly in binary (116 + 8.04 = 124.04) and whose CompNal leaves out the optional Moneda,
+        ' pass as well.
+        File.WriteAllText(P("cert.pem"), File.ReadAllText(P("cert.pem")).Replace(vbLf, vbCrLf))
+        info = Validar({Nothing, Nothing, Xml(2, "c.xml", Function(x) x.Replace("Debe=""0"" Haber=""116""", "Debe=""8.04"" Haber=""124.04""").Replace(" Moneda=""MXN""", "")), Nothing, Nothing}, key:=Nothing)
+        Assert.Contains("* La información del archivo es correcta", info)
+        Assert.DoesNotContain("corresponde", info)
     End Sub
 
     <Theory>
     <InlineData(0, "SubCtaDe=""101""", "SubCtaDe=""102""", "* La Cuenta superior 102 utilizada en la cuenta 101.01 no existe en el archivo")>
+    <InlineData(0, " SubCtaDe=""101""", "", "* Sebe informar la subcuenta de la cuenta 101.01")>
     <InlineData(1, "Debe=""20""", "Debe=""25""", "* No cuadran cargos y abonos en la balanza")>
     <InlineData(2, "Haber=""116""", "Haber=""100""", "* La información de la póliza P1 es incorrecta.")>
     <InlineData(2, "Debe=""0"" Haber=""116""", "Debe=""0"" Haber=""0""", "* La información de Haber y Debe no pueden estar en 0 ambos para la cuenta  401")>
     <InlineData(2, " TipCamb=""18.5""", "", "* De debe informar el tipo de cambio para la cuenta  101")>
     <InlineData(3, "NumTramite=""AB123456789012""", "NumTramite=""""", "* El número de trámite no debe estar vacío para el tipo de silicitudDE")>
+    <InlineData(3, " NumTramite=""AB123456789012""", "", "* El número de trámite no debe estar vacío para el tipo de silicitudDE")>
     <InlineData(3, " TipCamb=""18.5""", "", "* De debe informar el tipo de cambio para la póliza  P1")>
     <InlineData(4, "NumOrden=""ABC6912345/01""", "NumOrden=""""", "* El número de orden no debe estar vacío para el tipo de silicitudFC")>
+    <InlineData(4, " NumOrden=""ABC6912345/01""", "", "* El número de orden no debe estar vacío para el tipo de silicitudFC")>
     Public Sub BrokenRuleIsReported(kind As Integer, good As String, bad As String, message As String)
         Dim files(4) As String
         files(kind) = Xml(kind, "mal.xml", Function(x) x.Replace(good, bad))
