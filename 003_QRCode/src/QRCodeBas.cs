@@ -8,7 +8,6 @@ using Microsoft.VisualBasic;
 
 namespace QRCode
 {
-    [Microsoft.VisualBasic.CompilerServices.StandardModule]
     internal sealed class QRCodeBas
     {
         public static string sCodigo;
@@ -37,8 +36,7 @@ namespace QRCode
             string[] args = Environment.GetCommandLineArgs();
             if (args.Length > 1)
             {
-                identificador = args[1];
-                identificador = GetIdentificador(identificador);
+                identificador = GetIdentificador(args[1]);
             }
             else
             {
@@ -101,7 +99,7 @@ namespace QRCode
             }
             else
             {
-                Interaction.MsgBox("Opción no válida!", MsgBoxStyle.OkOnly, null);
+                Interaction.MsgBox("Opción no válida!");
                 resultado = false;
             }
 
@@ -116,7 +114,7 @@ namespace QRCode
             // "codbarqr1234.txt".
             string ruta = DirActual() + "\\codbarqr" + identificador + ".txt";
             int linea = 1;
-            FileSystem.FileOpen(numeroArchivo, ruta, OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1);
+            FileSystem.FileOpen(numeroArchivo, ruta, OpenMode.Input);
             while (!FileSystem.EOF(numeroArchivo))
             {
                 string texto = FileSystem.LineInput(numeroArchivo);
