@@ -201,7 +201,7 @@ Public Class Form1
         Dim datos As String = ""
         ' An empty path or the name of a dialog component counts as no file chosen.
         If file <> "publicKeyDialog" And file <> "privateKeyDialog" And file <> "FileDialog" And file <> "" Then
-            If My.Computer.FileSystem.FileExists(file) And True Then
+            If My.Computer.FileSystem.FileExists(file) Then
                 datos = My.Computer.FileSystem.ReadAllText(file)
                 ' Op 1 is a PEM certificate and also fills cCertificado and noCert as a side
                 ' effect. Op 2 is a private key: .KEY is accepted by extension alone, while .PEM
@@ -995,14 +995,14 @@ Public Class Form1
     End Function
 
     Public Sub GetChars(ByRef cArray(,) As String, ByRef count As Int32)
-        Dim a As System.IO.StreamReader
+        Dim objReader As System.IO.StreamReader
         Dim cConv As String = ""
         Dim vHasta As Boolean = False
         If My.Computer.FileSystem.FileExists(cStartPath & "chars.txt") Then
-            a = New StreamReader(cStartPath & "chars.txt")
+            objReader = New StreamReader(cStartPath & "chars.txt")
             While Not vHasta
 
-                cConv = a.ReadLine
+                cConv = objReader.ReadLine
                 ' VB treats an empty string as equal to Nothing, so a blank line ends the read as
                 ' end of file does.
                 If cConv <> Nothing Then
@@ -1018,7 +1018,7 @@ Public Class Form1
                     vHasta = True
                 End If
             End While
-            a.Close()
+            objReader.Close()
         End If
     End Sub
 
