@@ -38,46 +38,46 @@ Public Class Form1
     End Sub
 
 
-    Private Sub OpenFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles publicKeyDialog.FileOk
+    Private Sub publicKeyDialog_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles publicKeyDialog.FileOk
 
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PublicKeyBox.DoubleClick
+    Private Sub PublicKeyBox_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PublicKeyBox.DoubleClick
         publicKeyDialog.Filter = "Archivos de llave Publica(*.pem)|*.pem"
         publicKeyDialog.ShowDialog()
         PublicKeyBox.Text = publicKeyDialog.FileName
     End Sub
 
-    Private Sub TextBox2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrivateKeyBox.DoubleClick
+    Private Sub PrivateKeyBox_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrivateKeyBox.DoubleClick
         privateKeyDialog.Filter = "Archivos de llave Privada(*.key)|*.key|Archivos de llave Privada(*.pem)|*.pem"
         privateKeyDialog.ShowDialog()
         PrivateKeyBox.Text = privateKeyDialog.FileName
     End Sub
 
-    Private Sub TextBox1_TextChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileCt.DoubleClick
+    Private Sub FileCt_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileCt.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
         ' FileDialog is shared by the five XML boxes. On cancel, FileName still holds the last
         ' path chosen through it, so the box takes FileName only when the dialog returns OK.
         If FileDialog.ShowDialog() = DialogResult.OK Then FileCt.Text = FileDialog.FileName
     End Sub
 
-    Private Sub FileBn_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileBn.DoubleClick
+    Private Sub FileBn_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileBn.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
         If FileDialog.ShowDialog() = DialogResult.OK Then FileBn.Text = FileDialog.FileName
     End Sub
 
-    Private Sub FilePl_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilePl.DoubleClick
+    Private Sub FilePl_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilePl.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
         If FileDialog.ShowDialog() = DialogResult.OK Then FilePl.Text = FileDialog.FileName
     End Sub
 
 
-    Private Sub FileAF_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileAF.DoubleClick
+    Private Sub FileAF_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileAF.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
         If FileDialog.ShowDialog() = DialogResult.OK Then FileAF.Text = FileDialog.FileName
     End Sub
 
-    Private Sub FileAC_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileAC.DoubleClick
+    Private Sub FileAC_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileAC.DoubleClick
         FileDialog.Filter = "Archivos XML(*.xml)|*.xml"
         If FileDialog.ShowDialog() = DialogResult.OK Then FileAC.Text = FileDialog.FileName
     End Sub
@@ -123,7 +123,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ValidarBtn.Click
+    Private Sub ValidarBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ValidarBtn.Click
         Dim msg As String = ""
         Dim Err As Int32 = 0
         lSave = False
@@ -465,7 +465,7 @@ Public Class Form1
             End If
 
             ' TipoSolicitud must exist on both auxiliaries. If SelectSingleNode finds no
-            ' attribute, InnerText throws, and the per-file Catch in Button1_Click logs it.
+            ' attribute, InnerText throws, and the per-file Catch in ValidarBtn_Click logs it.
             If nPos = 4 Or nPos = 5 Then
                 tipSol = nodo(0).SelectSingleNode("@" & "TipoSolicitud").InnerText
 
@@ -1201,7 +1201,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.DoubleClick
+    Private Sub PictureBox1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.DoubleClick
         Dim acercade As String = ""
         acercade &= "VALRELIN México 2015" & vbCrLf
         acercade &= vbCrLf
