@@ -35,10 +35,10 @@ namespace SunatConServices.classes
         {
             // TransportWithMessageCredential sends the user name and password in a WS-Security
             // header over HTTPS.
-            var binding = new BasicHttpBinding(BasicHttpSecurityMode.TransportWithMessageCredential).CreateBindingElements();
+            var bindingElements = new BasicHttpBinding(BasicHttpSecurityMode.TransportWithMessageCredential).CreateBindingElements();
             // With the timestamp removed, the security header carries only the username token.
-            binding.Find<SecurityBindingElement>().IncludeTimestamp = false;
-            return new CustomBinding(binding);
+            bindingElements.Find<SecurityBindingElement>().IncludeTimestamp = false;
+            return new CustomBinding(bindingElements);
         }
 
         private String _rootFolder = Environment.CurrentDirectory;
@@ -171,7 +171,7 @@ namespace SunatConServices.classes
             string ConstanciaRecepcion = "";
             string pRecibe = "";
             string cResult;
-            string cIssueTime = "";
+            string cTicketStatus = "";
             string cNomArchivo = Path.GetFileNameWithoutExtension(PathFileXML);
             string cTicket="";
             string cArchivo = "";
@@ -212,7 +212,7 @@ namespace SunatConServices.classes
                 sig.FirmaXML();
 
                 // Generar el Zip a partir de la firma
-                f.PathFile2Compress = sig.XMLFirma;
+                f.File2Compress = sig.XMLFirma;
                 f.NameFileZip = NombreZip;
                 f.isDevelop = _lDev;
                 f.NamedFile = Path.GetFileName(PathFileXML);
@@ -301,9 +301,9 @@ namespace SunatConServices.classes
                             {
                                 pRecibe = Convert.ToBase64String(result.content);
                             }
-                            // cIssueTime here carries the ticket's status code, not a time. It is
-                            // compared with "98" and "098" below and passed to DesZip as Status.
-                            cIssueTime = result.statusCode;
+                            // The ticket's status code is compared with "98" and "098" below and
+                            // passed to DesZip as Status.
+                            cTicketStatus = result.statusCode;
                         }
                         catch (FaultException e)
                         {
@@ -505,7 +505,7 @@ namespace SunatConServices.classes
                 {
                     // Status 98 on a summary means the ticket is still being processed. The ticket
                     // is written as IDCBaja so the caller can query it later, and no CDR is read.
-                    if (cIssueTime == "098" || cIssueTime == "98")
+                    if (cTicketStatus == "098" || cTicketStatus == "98")
                     {
                         if (cModel == "SE")
                         {
@@ -518,7 +518,7 @@ namespace SunatConServices.classes
                             sw.WriteLine("         <Date>" + DateTime.Now.ToString("yyyy - MM - dd") + " </Date>");
                             sw.WriteLine("         <Time>" + DateTime.Now.ToString("HH:mm:ss") + " </Time>");
                             sw.WriteLine("        <IDCBaja>" + ConstanciaRecepcion + "</IDCBaja>");
-                            sw.WriteLine("        <Status>" + cIssueTime + " </Status>");
+                            sw.WriteLine("        <Status>" + cTicketStatus + " </Status>");
                             sw.WriteLine("     </Message>");
                             sw.WriteLine("</Response>");
                             sw.Close();
@@ -592,7 +592,7 @@ namespace SunatConServices.classes
                         // Aqui proceso los documentos para dejarlos en el Portal
                         if (!string.IsNullOrEmpty(pRecibe) || (cModel=="S6" && cIndCDRGenerado=="1"))
                         {
-                            cResult= DesZip(pRecibe, cModel, cIssueTime, OSE, outputResponse, PathFileXML, cTicket);
+                            cResult= DesZip(pRecibe, cModel, cTicketStatus, OSE, outputResponse, PathFileXML, cTicket);
                             // An empty result means no .xml entry was parsed successfully.
                             if (string.Empty == cResult)
                             {
@@ -818,7 +818,7 @@ namespace SunatConServices.classes
     /// </summary>
     internal class clsZipFiles
     {
-        public byte[] PathFile2Compress;
+        public byte[] File2Compress;
         public string NameFileZip = "";
         public string NamedFile = "";
         public byte[] ZipFileGen;
@@ -831,14 +831,14 @@ namespace SunatConServices.classes
 
         public void GenZip()
         {
-            MemoryStream ms1 = new MemoryStream(PathFile2Compress);
+            MemoryStream msEntry = new MemoryStream(File2Compress);
             MemoryStream ms = new MemoryStream();
 
             // An existing archive at NameFileZip is removed first.
             File.Delete(NameFileZip);
             using ( ZipFile zip = new ZipFile(NameFileZip) )
             {
-                zip.AddEntry(NamedFile, ms1);
+                zip.AddEntry(NamedFile, msEntry);
                 // _lDev defaults to true, so a disk copy is written unless the caller turns it
                 // off.
                 if(isDevelop)
@@ -848,7 +848,7 @@ namespace SunatConServices.classes
                 zip.Save(ms);
                 this.ZipFileGen = ms.ToArray();
             }
-            ms1.Close();
+            msEntry.Close();
             ms.Close();
         }
     }
