@@ -313,12 +313,12 @@ namespace SunatConServices.classes
                             string cMessage = "";
                             if (OSE == "TCI")
                             {
-                                cCode = e.Message.ToString();
+                                cCode = e.Message;
                                 cMessage = JsonConvert.DeserializeObject<TCIRespuesta>(e.CreateMessageFault().GetDetail<XmlElement>().InnerText).descripcion;
                             }
                             else
                             {
-                                cCode = e.Code.Name.ToString();
+                                cCode = e.Code.Name;
                                 cMessage = e.Message;
                             }
 
@@ -451,12 +451,12 @@ namespace SunatConServices.classes
                         string cMessage = "";
                         if (OSE == "TCI")
                         {
-                            cCode = e.Message.ToString();
+                            cCode = e.Message;
                             cMessage = JsonConvert.DeserializeObject<TCIRespuesta>(e.CreateMessageFault().GetDetail<XmlElement>().InnerText).descripcion;
                         }
                         else
                         {
-                            cCode = e.Code.Name.ToString();
+                            cCode = e.Code.Name;
                             cMessage = e.Message;
                         }
 
@@ -481,7 +481,7 @@ namespace SunatConServices.classes
                         string cCode = "";
                         string cMessage = "";
 
-                        cCode = e.Message.ToString();
+                        cCode = e.Message;
 
                         sw.WriteLine("    <HasError>True</HasError>");
                         sw.WriteLine("    <Exception>");
@@ -631,12 +631,12 @@ namespace SunatConServices.classes
                 string cMessage = "";
                 if (OSE == "TCI")
                 {
-                    cCode = e.Message.ToString();
+                    cCode = e.Message;
                     cMessage = JsonConvert.DeserializeObject<TCIRespuesta>(e.CreateMessageFault().GetDetail<XmlElement>().InnerText).descripcion;
                 }
                 else
                 {
-                    cCode = e.Code.Name.ToString();
+                    cCode = e.Code.Name;
                     cMessage = e.Message;
                 }
 
