@@ -97,7 +97,7 @@ Public Class Inicio
         Dim nodeCFDi As XmlNodeList
         Dim fechaCFDi As String = ""
         Dim aUUID() As String
-        Dim nOpcion As Integer
+        Dim nPosXml As Integer
         Dim cUUIDRel As String = ""
 
         Dim cClvMotivo As String = ""
@@ -189,9 +189,9 @@ Public Class Inicio
 
         For Each Archivo In aComprobantes
             If Opcion = "S" Then
-                nOpcion = Archivo.ToUpper().IndexOf(".XML")
-                nombre_archivo = Archivo.Substring(0, nOpcion + 4)
-                aUUID = Mid(Archivo, nOpcion + 6).Split(" ")
+                nPosXml = Archivo.ToUpper().IndexOf(".XML")
+                nombre_archivo = Archivo.Substring(0, nPosXml + 4)
+                aUUID = Mid(Archivo, nPosXml + 6).Split(" ")
                 cClvMotivo = aUUID(0)
 
                 If aUUID.Length > 1 Then
@@ -753,22 +753,22 @@ Public Class Inicio
     ''' ProgresPro set to the entry count.
     ''' </summary>
     Private Sub Progreso(ByVal cOpcProc As String)
-        Dim nOpcProc As String = "Timbrando"
+        Dim cAccion As String = "Timbrando"
         If cOpcProc = "T" Then
-            nOpcProc = "Timbrando"
+            cAccion = "Timbrando"
         ElseIf cOpcProc = "C" Then
-            nOpcProc = "Cancelando"
+            cAccion = "Cancelando"
         ElseIf cOpcProc = "E" Then
-            nOpcProc = "Consultando"
+            cAccion = "Consultando"
         ElseIf cOpcProc = "S" Then
-            nOpcProc = "Cancelando"
+            cAccion = "Cancelando"
         End If
         With progresBar
             .Value += 1
 
         End With
 
-        FormBarra.Text = nOpcProc & " con " & Application.ProductName & " " & Application.ProductVersion & " " &
+        FormBarra.Text = cAccion & " con " & Application.ProductName & " " & Application.ProductVersion & " " &
            progresBar.Value & "/" & total
     End Sub
 
