@@ -556,12 +556,10 @@ Public Class Inicio
             End If
         Catch ex As Exception
             WriteToErrorLog("1710", MensajeErr(ex.Message, nHasta, ruta & archivo & ".out"), "", 1)
-            Dim codEsp As String = "1710"
-            Dim msgEsp As String = ex.Message
             ' GravaExcepcion runs after MensajeErr and writes the same .out path, so the "<ERROR
             ' ...>" text is replaced by a serialized ClsCancela carrying code 1710 and the
             ' exception message.
-            GravaExcepcion(ruta & archivo & ".out", codEsp, msgEsp)
+            GravaExcepcion(ruta & archivo & ".out", "1710", ex.Message)
         End Try
     End Sub
 
